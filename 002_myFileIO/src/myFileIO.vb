@@ -202,6 +202,7 @@ OneIn:
                     If s = "String" Then bw.Write("s"c) : bw.Write(CStr(data(i))) : GoTo OneIn
                     If s = "Int32" Then bw.Write("i"c) : bw.Write(CInt(data(i))) : GoTo OneIn
                     If s = "Double" Then bw.Write("d"c) : bw.Write(CDbl(data(i))) : GoTo OneIn
+                    If s = "Decimal" Then bw.Write("x"c) : bw.Write(CDec(data(i))) : GoTo OneIn
                     If s = "DateTime" Then bw.Write("t"c) : bw.Write(CStr(data(i))) : GoTo OneIn
                     If s = "Boolean" Then bw.Write("b"c) : bw.Write(CBool(data(i))) : GoTo OneIn
 OneIn:
