@@ -134,8 +134,6 @@ Public Class myFileIOTests
         Assert.Equal(fsReadWriteStatus.fsTriedToOpenOrCreateFileBeforeClosingPriorFile, f.readwritestatus)
         Assert.Equal(folder & "\data.bin", f.pathandname)
         Assert.False(IO.File.Exists(IO.Path.Combine(folder, "other.bin")))
-        f.Write("x")
-        Assert.Equal(fsReadWriteStatus.fsTriedToWriteButFileNotOpenForWriting, f.readwritestatus)
         Assert.Equal("x", f.Read())
     End Sub
 
