@@ -55,14 +55,19 @@ Public Class myFileIOTests
 
     <Fact>
     Public Sub F3_TypedReadTakesOnlyAValueOfTheSameType()
-        WriteNew(5, "five")
+        f.CreateNewFileForWriting("data.bin", folder)
+        f.Write(5, "five")
+        f.Write(New Collection From {6})
+        f.CloseFile()
         f.OpenExistingFileForReading("data.bin", folder)
         Dim number As Object = 0
         f.Read(number)
         Assert.Equal(5, number)
-        f.Read(number)
-        Assert.Equal(5, number)
-        Assert.Equal(fsReadWriteStatus.fsUnexpectedDataTypeRead, f.readwritestatus)
+        For Each notANumber In {"five", "a collection"}
+            f.Read(number)
+            Assert.Equal(5, number)
+            Assert.Equal(fsReadWriteStatus.fsUnexpectedDataTypeRead, f.readwritestatus)
+        Next
     End Sub
 
     <Fact>

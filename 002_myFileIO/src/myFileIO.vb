@@ -161,8 +161,9 @@ Public Class myFileIO
                     If s = "Int32" Then bw.Write("i"c) : bw.Write(CInt(data(i))) : GoTo OneIn
                     If s = "Double" Then bw.Write("d"c) : bw.Write(CDbl(data(i))) : GoTo OneIn
                     If s = "Decimal" Then bw.Write("x"c) : bw.Write(CDec(data(i))) : GoTo OneIn
-                    ' A date is stored as text from CStr and parsed back with CDate when read.
-                    If s = "DateTime" Then bw.Write("t"c) : bw.Write(CStr(data(i))) : GoTo OneIn
+                    ' A date is stored as culture-invariant text to the tick and parsed back with CDate
+                    ' when read.
+                    If s = "DateTime" Then bw.Write("t"c) : bw.Write(CDate(data(i)).ToString("yyyy-MM-dd'T'HH:mm:ss.fffffff", Globalization.CultureInfo.InvariantCulture)) : GoTo OneIn
                     If s = "Boolean" Then bw.Write("b"c) : bw.Write(CBool(data(i))) : GoTo OneIn
 ' A value whose type matches none of the tests above writes nothing but still reaches this line
 ' and sets fsOk.
@@ -203,7 +204,7 @@ OneIn:
                     If s = "Int32" Then bw.Write("i"c) : bw.Write(CInt(data(i))) : GoTo OneIn
                     If s = "Double" Then bw.Write("d"c) : bw.Write(CDbl(data(i))) : GoTo OneIn
                     If s = "Decimal" Then bw.Write("x"c) : bw.Write(CDec(data(i))) : GoTo OneIn
-                    If s = "DateTime" Then bw.Write("t"c) : bw.Write(CStr(data(i))) : GoTo OneIn
+                    If s = "DateTime" Then bw.Write("t"c) : bw.Write(CDate(data(i)).ToString("yyyy-MM-dd'T'HH:mm:ss.fffffff", Globalization.CultureInfo.InvariantCulture)) : GoTo OneIn
                     If s = "Boolean" Then bw.Write("b"c) : bw.Write(CBool(data(i))) : GoTo OneIn
 OneIn:
                     fReadWriteStatus = fsReadWriteStatus.fsOk
@@ -233,8 +234,12 @@ OneIn:
                         Case "x"c : Read = br.ReadDecimal
                         Case "t"c : Read = CDate(br.ReadString)
                         Case "b"c : Read = br.ReadBoolean
-                        ' An unknown tag returns Nothing while the status is still set to fsOk.
+                        ' A tag Read cannot decode, such as a collection's "l", returns Nothing with
+                        ' status fsUnexpectedDataTypeRead.
                         Case Else
+                            EMessage("Unexpected data type read")
+                            fReadWriteStatus = fsReadWriteStatus.fsUnexpectedDataTypeRead
+                            Exit Function
                     End Select
                     fReadWriteStatus = fsReadWriteStatus.fsOk
                 Else
