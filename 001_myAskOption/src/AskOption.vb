@@ -6,7 +6,7 @@ Public Class AskOption
 
     Private Shared intChosenOption As Integer
     Private Shared txtChosenOption As String                        'exit text for "AskOptionText" function
-    Private Shared o1() As String                                   'list of options
+    Private Shared Options() As String                              'list of options
 
     Private Shared loc As Point
     ''' <summary>
@@ -17,23 +17,23 @@ Public Class AskOption
     ''' <summary>
     ''' Blocks until the dialog closes.
     ''' </summary>
-    Public Shared Function AskOptionNumber(ByVal location As Point, ByVal Title As String, ByVal Prompt As String, ByVal ParamArray o1() As String) As Short
+    Public Shared Function AskOptionNumber(ByVal location As Point, ByVal Title As String, ByVal Prompt As String, ByVal ParamArray Options() As String) As Short
         loc = location
-        Ask(Title, Prompt, o1)
+        Ask(Title, Prompt, Options)
         Return intChosenOption
     End Function
-    Public Shared Function AskOptionText(ByVal location As Point, ByVal Title As String, ByVal Prompt As String, ByVal ParamArray o1() As String) As String
+    Public Shared Function AskOptionText(ByVal location As Point, ByVal Title As String, ByVal Prompt As String, ByVal ParamArray Options() As String) As String
         loc = location
-        Ask(Title, Prompt, o1)
+        Ask(Title, Prompt, Options)
         Return txtChosenOption
     End Function
     Private Shared Sub Ask(ByVal Title As String, _
-        ByVal Prompt As String, ByRef o1() As String)
+        ByVal Prompt As String, ByRef Options() As String)
         '  Modal representation as managed by this procedure.
         If IsNothing(mdlg) Then
             mdlg = New frmAskOption
         End If
-        mdlg.SetUpAndShow(loc, Title, Prompt, intWidth, o1)
+        mdlg.SetUpAndShow(loc, Title, Prompt, intWidth, Options)
     End Sub
     ''' <summary>
     ''' Raised as the form closes, before ShowDialog returns, so both values are set when Ask

@@ -86,7 +86,7 @@ Friend Class frmAskOption
         ' updated.
         Selected.PerformClick()
     End Sub
-    Friend Sub SetUpAndShow(ByVal loc As Point, ByVal Title As String, ByVal Prompt As String, ByVal Width As Integer, ByVal o1() As String)
+    Friend Sub SetUpAndShow(ByVal loc As Point, ByVal Title As String, ByVal Prompt As String, ByVal Width As Integer, ByVal Options() As String)
         Dim headerheight, intSpace As Integer
         Dim OldRB As RadioButton
         Dim OldLBL As Label
@@ -96,8 +96,8 @@ Friend Class frmAskOption
 
         headerheight = lblPrompt.Height
         intSpace = Label0.Height
-        ' At least one option is required: an empty list gives -1 and o1(0) below fails.
-        LastItem = o1.GetUpperBound(0)
+        ' At least one option is required: an empty list gives -1 and Options(0) below fails.
+        LastItem = Options.GetUpperBound(0)
         SetWidth(Width)
         If Title <> "" Then Me.Text = Title                         'set the dialog title
         If Prompt <> "" Then Me.lblPrompt.Text = Prompt
@@ -106,7 +106,7 @@ Friend Class frmAskOption
         Label0.Top = lblPrompt.Top + lblPrompt.Height + Gap
 
         Option0.Top = Label0.Top - Offset
-        Label0.Text = o1(0)
+        Label0.Text = Options(0)
         'adjust height
         Me.ClientSize = New Size(Me.ClientSize.Width, Label0.Top + Label0.Height + Gap + cmdOk.Height + Gap)
 
@@ -127,7 +127,7 @@ Friend Class frmAskOption
             NewLBL.Margin = OldLBL.Margin
 
             NewLBL.Top = OldLBL.Top + OldLBL.Height + Gap
-            NewLBL.Text = o1(i)
+            NewLBL.Text = Options(i)
             Me.Controls.Add(NewLBL)
             NewLBL.Visible = True
             Me.Height = Me.Height + NewLBL.Height + Gap
