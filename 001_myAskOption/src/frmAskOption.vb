@@ -28,7 +28,7 @@ Friend Class frmAskOption
         If eventSender.Checked And eventSender.name <> "" Then
             'store selected text
             CurrentSelection = CType(Mid(eventSender.name, 7), Short)
-            CurrentText = Me.Controls("Label" & CInt(CurrentSelection)).Text
+            CurrentText = Me.Controls("Label" & CurrentSelection).Text
         End If
     End Sub
     ''' <summary>
@@ -80,22 +80,19 @@ Friend Class frmAskOption
         'avoid the tab being written to the option knob
         e.SuppressKeyPress = True
         'position on the selected option
-        Selected = Controls("Option" & CInt(CurrentSelection))
+        Selected = Controls("Option" & CurrentSelection)
         Selected.Focus()
         ' Checking the button raises SelectionChange, which is the only place CurrentText is
         ' updated.
         Selected.PerformClick()
     End Sub
     Friend Sub SetUpAndShow(ByVal loc As Point, ByVal Title As String, ByVal Prompt As String, ByVal Width As Integer, ByVal Options() As String)
-        Dim headerheight, intSpace As Integer
         Dim OldRB As RadioButton
         Dim OldLBL As Label
         Dim NewRB As RadioButton
         Dim NewLBL As Label
         Dim i As Short
 
-        headerheight = lblPrompt.Height
-        intSpace = Label0.Height
         ' At least one option is required: an empty list gives -1 and Options(0) below fails.
         LastItem = Options.GetUpperBound(0)
         SetWidth(Width)
@@ -212,6 +209,6 @@ Friend Class frmAskOption
 
     Private Sub frmAskOption_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Click
         ' Positions the focus at the current option
-        CType(Me.Controls.Item("Option" & CurrentSelection), RadioButton).Focus()
+        Me.Controls.Item("Option" & CurrentSelection).Focus()
     End Sub
 End Class
