@@ -145,7 +145,7 @@ Public Class myFileIO
     ''' decoding by that tag, so the tags here must match the cases there.
     ''' </summary>
     Public Sub Write(ByVal ParamArray data() As Object)
-        Dim i, j As Integer
+        Dim i As Integer
         Dim s As String
 
         ' With no values the status is left as it was.
@@ -186,7 +186,7 @@ OneIn:
     ''' </summary>
     Public Sub Write(ByVal data As Collection)
         Dim s As String
-        Dim i, j As Integer
+        Dim i As Integer
 
         ' An empty collection writes nothing, not even the "l" header, and leaves the status as it
         ' was.
@@ -294,13 +294,13 @@ OneIn:
                         ' collection can hold fewer than numitems items.
                         If br.PeekChar <> -1 Then
                             Select Case br.ReadChar
-                                Case "c"c : c.Add((br.ReadChar))
-                                Case "s"c : c.Add(CStr(br.ReadString))
-                                Case "i"c : c.Add(CInt(br.ReadInt32))
-                                Case "d"c : c.Add(CDbl(br.ReadDouble))
-                                Case "x"c : c.Add(CDec(br.ReadDecimal))
+                                Case "c"c : c.Add(br.ReadChar)
+                                Case "s"c : c.Add(br.ReadString)
+                                Case "i"c : c.Add(br.ReadInt32)
+                                Case "d"c : c.Add(br.ReadDouble)
+                                Case "x"c : c.Add(br.ReadDecimal)
                                 Case "t"c : c.Add(CDate(br.ReadString))
-                                Case "b"c : c.Add(CBool(br.ReadBoolean))
+                                Case "b"c : c.Add(br.ReadBoolean)
                                     ' Just skip if other stuff encountered ...
                                 Case Else
                             End Select
